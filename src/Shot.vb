@@ -1,0 +1,45 @@
+Public Class Shot
+    Inherits Chara
+
+    Private vVX As Integer
+    Private vVY As Integer
+    Private fAngle As Integer
+    Private fOut As Integer
+
+    Private Const SHOT_SPEED As Integer = 8
+
+    Public Sub MoveEx(ByVal pGs As GameScreen)
+
+        ' Out is recomputed every move and becomes 1 once any edge leaves the screen, even partly.
+        Move(vVX, vVY)
+        fOut = 0
+        If X < pGs.X Then
+            fOut = 1
+        End If
+        If X + Width > pGs.X + pGs.Width Then
+            fOut = 1
+        End If
+        If Y < pGs.Y Then
+            fOut = 1
+        End If
+        If Y + Height > pGs.Y + pGs.Height Then
+            fOut = 1
+        End If
+
+    End Sub
+
+    Public Sub SetAngle(pAngle As Integer)
+        fAngle = pAngle
+        Dim vRad As Double = Radian(fAngle)
+        ' CInt rounds, so 250 gives vVX -3, vVY -8, and 270 gives 0 and -8.
+        vVX = CInt(Math.Cos(vRad) * SHOT_SPEED)
+        vVY = CInt(Math.Sin(vRad) * SHOT_SPEED)
+    End Sub
+
+    Public ReadOnly Property Out As Integer
+        Get
+            Return fOut
+        End Get
+    End Property
+
+End Class
