@@ -28,12 +28,12 @@ Public Class Shot
 
     End Sub
 
-    Public Sub SetAngle(pAngle As Integer)
+    Public Sub SetAngle(pAngle As Integer, Optional pSpeed As Integer = SHOT_SPEED)
         fAngle = pAngle
         Dim vRad As Double = Radian(fAngle)
         ' CInt rounds, so 250 gives vVX -3, vVY -8, and 270 gives 0 and -8.
-        vVX = CInt(Math.Cos(vRad) * SHOT_SPEED)
-        vVY = CInt(Math.Sin(vRad) * SHOT_SPEED)
+        vVX = CInt(Math.Cos(vRad) * pSpeed)
+        vVY = CInt(Math.Sin(vRad) * pSpeed)
     End Sub
 
     Public ReadOnly Property Out As Integer

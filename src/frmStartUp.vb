@@ -25,7 +25,7 @@ Public Class frmStartUp
         End If
 
         Me.Hide()
-        Call Main()
+        Call modMain.Main()
 
     End Sub
 

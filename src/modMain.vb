@@ -1560,7 +1560,7 @@ Module modMain
 
         End With
 
-        For vCnt = 0 To 50
+        For vCnt = 0 To 499
 
             If oBallet(vCnt) IsNot Nothing Then
 
