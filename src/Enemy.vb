@@ -57,7 +57,7 @@ Public Class Enemy
 
     ''' <summary>
     ''' Air enemies move every frame; ground ones take their own step only on the frames the map
-    ''' scrolls (pShFlg 1). Out is 1 once the box lies wholly outside the view.
+    ''' scrolls (pShFlg 1). Out is 1 once any edge leaves the view, as for a Shot.
     ''' </summary>
     Public Sub MoveEx(pGs As GameScreen, pShFlg As Integer)
         If fPos = 0 Or pShFlg = 1 Then
@@ -71,7 +71,7 @@ Public Class Enemy
         End If
 
         fOut = 0
-        If X + Width <= pGs.X Or X >= pGs.X + pGs.Width Or Y + Height <= pGs.Y Or Y >= pGs.Y + pGs.Height Then
+        If X < pGs.X Or X + Width > pGs.X + pGs.Width Or Y < pGs.Y Or Y + Height > pGs.Y + pGs.Height Then
             fOut = 1
         End If
     End Sub

@@ -41,7 +41,7 @@ Public Class CharaTests
     End Sub
 
     <Fact>
-    Public Sub GroundEnemyStepsWithScrollAndLeavesWhollyOutside()
+    Public Sub GroundEnemyStepsWithScrollAndLeavesAtViewEdge()
         LoadStage()
         Dim vTank As New Enemy
         vTank.SetParameters(300, 440, 32, 32)
@@ -51,7 +51,7 @@ Public Class CharaTests
         vTank.MoveEx(oBack, 1)
         Assert.Equal(301, vTank.X)
 
-        vTank.Move(0, 39)
+        vTank.Move(0, 8)
         vTank.MoveEx(oBack, 2)
         Assert.Equal(0, vTank.Out)
         vTank.Move(0, 1)
