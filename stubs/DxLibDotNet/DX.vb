@@ -215,22 +215,23 @@ Namespace DxLibDLL
         ''' </summary>
         Private Shared Function Blit(pHnd As Integer, pSrc As Rectangle, pDest As RectangleF, pAngle As Double, pTrans As Integer, pTurn As Integer) As Integer
             If Not IsGraph(pHnd) Then Return -1
-            Dim vAttr As New ImageAttributes()
-            If pTrans = 1 Then vAttr.SetColorKey(fTrans, fTrans)
-            If fBright(0) < 255 Or fBright(1) < 255 Or fBright(2) < 255 Then
-                Dim vMatrix As New ColorMatrix()
-                vMatrix.Matrix00 = fBright(0) / 255.0F
-                vMatrix.Matrix11 = fBright(1) / 255.0F
-                vMatrix.Matrix22 = fBright(2) / 255.0F
-                vAttr.SetColorMatrix(vMatrix)
-            End If
-            Return Paint(Sub(pG)
-                             pG.TranslateTransform(pDest.X + pDest.Width / 2, pDest.Y + pDest.Height / 2)
-                             pG.RotateTransform(CSng(pAngle * 180 / Math.PI))
-                             pG.ScaleTransform(If(pTurn = 1, -1, 1), 1)
-                             pG.DrawImage(fGraphs(pHnd), New Rectangle(CInt(-pDest.Width / 2), CInt(-pDest.Height / 2), CInt(pDest.Width), CInt(pDest.Height)),
-                                          pSrc.X, pSrc.Y, pSrc.Width, pSrc.Height, GraphicsUnit.Pixel, vAttr)
-                         End Sub)
+            Using vAttr As New ImageAttributes()
+                If pTrans = 1 Then vAttr.SetColorKey(fTrans, fTrans)
+                If fBright(0) < 255 Or fBright(1) < 255 Or fBright(2) < 255 Then
+                    Dim vMatrix As New ColorMatrix()
+                    vMatrix.Matrix00 = fBright(0) / 255.0F
+                    vMatrix.Matrix11 = fBright(1) / 255.0F
+                    vMatrix.Matrix22 = fBright(2) / 255.0F
+                    vAttr.SetColorMatrix(vMatrix)
+                End If
+                Return Paint(Sub(pG)
+                                 pG.TranslateTransform(pDest.X + pDest.Width / 2, pDest.Y + pDest.Height / 2)
+                                 pG.RotateTransform(CSng(pAngle * 180 / Math.PI))
+                                 pG.ScaleTransform(If(pTurn = 1, -1, 1), 1)
+                                 pG.DrawImage(fGraphs(pHnd), New Rectangle(CInt(-pDest.Width / 2), CInt(-pDest.Height / 2), CInt(pDest.Width), CInt(pDest.Height)),
+                                              pSrc.X, pSrc.Y, pSrc.Width, pSrc.Height, GraphicsUnit.Pixel, vAttr)
+                             End Sub)
+            End Using
         End Function
 
         ''' <summary>
