@@ -307,6 +307,8 @@ Module modMain
 
         stage = 1
 
+        vLoop = 1
+
         vExtend = 5000
 
         vSaveSY = 2208
@@ -1124,14 +1126,18 @@ Module modMain
                         oBigBomb(vCnt) = Nothing
 
                         ' The end of a big explosion starts the slowest fade (255 frames) and
-                        ' marks the stage cleared.
-                        vFadeStat = 1
+                        ' marks the stage cleared, unless the player is already down.
+                        If vExitStat = 0 Then
 
-                        vFadeSpd = 1
+                            vFadeStat = 1
 
-                        vFadeCnt = 255
+                            vFadeSpd = 1
 
-                        vExitStat = 2
+                            vFadeCnt = 255
+
+                            vExitStat = 2
+
+                        End If
 
                     End If
 
@@ -1181,7 +1187,7 @@ Module modMain
                 ' big explosion.
                 If stage = 1 Or stage = 3 Then
 
-                    If oBack.ScrollY <= 0 Then
+                    If oBack.ScrollY <= 0 And vExitStat = 0 Then
 
                         vFadeStat = 1
 
@@ -1340,12 +1346,11 @@ Module modMain
 
                 CheckHitShotEnemy = 0
 
-                ' The test uses strict comparisons, so boxes with the same left edge or the same
-                ' top edge never overlap on that axis. For example, shot X 100 and enemy X 100
-                ' give no hit.
-                If ((vLeft1 > vLeft2 And vLeft1 < vLeft2 + vWidth2) Or _
+                ' Boxes with the same left or top edge overlap on that axis; boxes that only touch
+                ' do not. For example, shot X 100 and enemy X 100 give a hit.
+                If ((vLeft1 >= vLeft2 And vLeft1 < vLeft2 + vWidth2) Or _
                    (vLeft2 > vLeft1 And vLeft2 < vLeft1 + vWidth1)) And _
-                   ((vTop1 > vTop2 And vTop1 < vTop2 + vHeight2) Or _
+                   ((vTop1 >= vTop2 And vTop1 < vTop2 + vHeight2) Or _
                    (vTop2 > vTop1 And vTop2 < vTop1 + vHeight1)) Then
 
                     CheckHitShotEnemy = vCnt + 1
@@ -1401,9 +1406,9 @@ Module modMain
 
             CheckHitShotBoss = 0
 
-            If ((vLeft1 > vLeft2 And vLeft1 < vLeft2 + vWidth2) Or _
+            If ((vLeft1 >= vLeft2 And vLeft1 < vLeft2 + vWidth2) Or _
                   (vLeft2 > vLeft1 And vLeft2 < vLeft1 + vWidth1)) And _
-                  ((vTop1 > vTop2 And vTop1 < vTop2 + vHeight2) Or _
+                  ((vTop1 >= vTop2 And vTop1 < vTop2 + vHeight2) Or _
                   (vTop2 > vTop1 And vTop2 < vTop1 + vHeight1)) Then
 
                 CheckHitShotBoss = 1
@@ -1462,9 +1467,9 @@ Module modMain
 
                     CheckHitPlayerEnemy = 0
 
-                    If ((vLeft1 > vLeft2 And vLeft1 < vLeft2 + vWidth2) Or _
+                    If ((vLeft1 >= vLeft2 And vLeft1 < vLeft2 + vWidth2) Or _
                        (vLeft2 > vLeft1 And vLeft2 < vLeft1 + vWidth1)) And _
-                       ((vTop1 > vTop2 And vTop1 < vTop2 + vHeight2) Or _
+                       ((vTop1 >= vTop2 And vTop1 < vTop2 + vHeight2) Or _
                        (vTop2 > vTop1 And vTop2 < vTop1 + vHeight1)) Then
 
                         CheckHitPlayerEnemy = 1
@@ -1521,9 +1526,9 @@ Module modMain
 
             CheckHitPlayerBoss = 0
 
-            If ((vLeft1 > vLeft2 And vLeft1 < vLeft2 + vWidth2) Or _
+            If ((vLeft1 >= vLeft2 And vLeft1 < vLeft2 + vWidth2) Or _
                   (vLeft2 > vLeft1 And vLeft2 < vLeft1 + vWidth1)) And _
-                  ((vTop1 > vTop2 And vTop1 < vTop2 + vHeight2) Or _
+                  ((vTop1 >= vTop2 And vTop1 < vTop2 + vHeight2) Or _
                   (vTop2 > vTop1 And vTop2 < vTop1 + vHeight1)) Then
 
                 CheckHitPlayerBoss = 1
@@ -1578,9 +1583,9 @@ Module modMain
 
                 CheckHitPlayerBallet = 0
 
-                If ((vLeft1 > vLeft2 And vLeft1 < vLeft2 + vWidth2) Or _
+                If ((vLeft1 >= vLeft2 And vLeft1 < vLeft2 + vWidth2) Or _
                    (vLeft2 > vLeft1 And vLeft2 < vLeft1 + vWidth1)) And _
-                   ((vTop1 > vTop2 And vTop1 < vTop2 + vHeight2) Or _
+                   ((vTop1 >= vTop2 And vTop1 < vTop2 + vHeight2) Or _
                    (vTop2 > vTop1 And vTop2 < vTop1 + vHeight1)) Then
 
                     CheckHitPlayerBallet = 1
@@ -1638,9 +1643,9 @@ Module modMain
 
                 CheckHitPlayerItem = 0
 
-                If ((vLeft1 > vLeft2 And vLeft1 < vLeft2 + vWidth2) Or _
+                If ((vLeft1 >= vLeft2 And vLeft1 < vLeft2 + vWidth2) Or _
                    (vLeft2 > vLeft1 And vLeft2 < vLeft1 + vWidth1)) And _
-                   ((vTop1 > vTop2 And vTop1 < vTop2 + vHeight2) Or _
+                   ((vTop1 >= vTop2 And vTop1 < vTop2 + vHeight2) Or _
                    (vTop2 > vTop1 And vTop2 < vTop1 + vHeight1)) Then
 
                     CheckHitPlayerItem = vCnt + 1

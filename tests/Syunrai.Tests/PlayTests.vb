@@ -92,13 +92,13 @@ Public Class PlayTests
     End Sub
 
     <Fact>
-    Public Sub HitTestsNeedStrictOverlapAndSeeEveryBulletSlot()
+    Public Sub HitTestsNeedOverlapAndSeeEveryBulletSlot()
         oShot(0) = New Shot
         oShot(0).SetParameters(100, 100, 15, 32)
         oEnemy(3) = New Enemy
-        oEnemy(3).SetParameters(90, 110, 32, 32)
+        oEnemy(3).SetParameters(100, 110, 32, 32)
         Assert.Equal(4, CheckHitShotEnemy(0))
-        oEnemy(3).SetLocate(100, 110)
+        oEnemy(3).SetLocate(115, 110)
         Assert.Equal(0, CheckHitShotEnemy(0))
 
         oMyHeli.SetLocate(300, 300)
