@@ -86,12 +86,12 @@ Public Class Enemy
     Public Sub Fire()
         Dim vDX As Double = oMyHeli.X + oMyHeli.Width / 2 - (X + Width / 2)
         Dim vDY As Double = oMyHeli.Y + oMyHeli.Height / 2 - (Y + Height / 2)
-        For a As Integer = 0 To BALLETS_MAX - 1
-            If oBallet(a) Is Nothing Then
-                oBallet(a) = New Ballet
-                oBallet(a).SetSize(BALLET_W, BALLET_H)
-                oBallet(a).SetLocate(X + Width / 2 - BALLET_W / 2, Y + Height / 2 - BALLET_H / 2)
-                oBallet(a).SetAngle(CInt(Math.Atan2(vDY, vDX) * 180 / Math.PI), BALLET_SPD)
+        For vCnt As Integer = 0 To BALLETS_MAX - 1
+            If oBallet(vCnt) Is Nothing Then
+                oBallet(vCnt) = New Ballet
+                oBallet(vCnt).SetSize(BALLET_W, BALLET_H)
+                oBallet(vCnt).SetLocate(X + Width / 2 - BALLET_W / 2, Y + Height / 2 - BALLET_H / 2)
+                oBallet(vCnt).SetAngle(CInt(Math.Atan2(vDY, vDX) * 180 / Math.PI), BALLET_SPD)
                 Exit For
             End If
         Next

@@ -84,13 +84,13 @@ Public Class CharaTests
     Public Sub ExplosionsEndAfterTheirLastPicture()
         Dim vBombs() As Explode = {New Explode(0, 0), New BigBomb(100, 100)}
         Dim vPictures() As Integer = {10, 15}
-        For a As Integer = 0 To 1
-            For vCnt As Integer = 1 To vPictures(a) * BOMB_SPD - 1
-                vBombs(a).Draw()
+        For vKind As Integer = 0 To 1
+            For vCnt As Integer = 1 To vPictures(vKind) * BOMB_SPD - 1
+                vBombs(vKind).Draw()
             Next
-            Assert.Equal(0, vBombs(a).ExplodeEnd)
-            vBombs(a).Draw()
-            Assert.Equal(1, vBombs(a).ExplodeEnd)
+            Assert.Equal(0, vBombs(vKind).ExplodeEnd)
+            vBombs(vKind).Draw()
+            Assert.Equal(1, vBombs(vKind).ExplodeEnd)
         Next
     End Sub
 
