@@ -69,12 +69,12 @@ Public Class MyHeli
 
     Public Sub MakeShot(pAngle As Integer)
         ' Uses the first free slot; with all SHOTS_MAX slots in use the shot is dropped.
-        For a As Integer = 0 To SHOTS_MAX - 1
-            If oShot(a) Is Nothing Then
-                oShot(a) = New Shot
-                oShot(a).SetSize(15, 32)
-                oShot(a).SetLocate(X + Width / 2 - oShot(a).Width / 2, Y - oShot(a).Height)
-                oShot(a).SetAngle(pAngle)
+        For vCnt As Integer = 0 To SHOTS_MAX - 1
+            If oShot(vCnt) Is Nothing Then
+                oShot(vCnt) = New Shot
+                oShot(vCnt).SetSize(15, 32)
+                oShot(vCnt).SetLocate(X + Width / 2 - oShot(vCnt).Width / 2, Y - oShot(vCnt).Height)
+                oShot(vCnt).SetAngle(pAngle)
                 Exit For
             End If
         Next

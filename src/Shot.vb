@@ -1,8 +1,8 @@
 Public Class Shot
     Inherits Chara
 
-    Private vVX As Integer
-    Private vVY As Integer
+    Private fVX As Integer
+    Private fVY As Integer
     Private fAngle As Integer
     Private fOut As Integer
 
@@ -11,7 +11,7 @@ Public Class Shot
     Public Sub MoveEx(ByVal pGs As GameScreen)
 
         ' Out is recomputed every move and becomes 1 once any edge leaves the screen, even partly.
-        Move(vVX, vVY)
+        Move(fVX, fVY)
         fOut = 0
         If X < pGs.X Then
             fOut = 1
@@ -31,9 +31,9 @@ Public Class Shot
     Public Sub SetAngle(pAngle As Integer, Optional pSpeed As Integer = SHOT_SPEED)
         fAngle = pAngle
         Dim vRad As Double = Radian(fAngle)
-        ' CInt rounds, so 250 gives vVX -3, vVY -8, and 270 gives 0 and -8.
-        vVX = CInt(Math.Cos(vRad) * pSpeed)
-        vVY = CInt(Math.Sin(vRad) * pSpeed)
+        ' CInt rounds, so 250 gives fVX -3, fVY -8, and 270 gives 0 and -8.
+        fVX = CInt(Math.Cos(vRad) * pSpeed)
+        fVY = CInt(Math.Sin(vRad) * pSpeed)
     End Sub
 
     Public ReadOnly Property Out As Integer
