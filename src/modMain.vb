@@ -164,12 +164,9 @@ Module modMain
 
             .Counter = 0
 
-            ' PopRate and AttackRate are Integer, so 1.0001 / 2 (0.50005) rounds to 1. A plain 0.5
-            ' would round to even, giving 0, and 100 / PopRate in GameMain would then be infinite
-            ' and fail to convert.
-            .PopRate = 1.0001 / 2
+            .PopRate = 1
 
-            .AttackRate = 1.0001 / 2
+            .AttackRate = 1
 
         End With
 
@@ -179,7 +176,7 @@ Module modMain
 
             .PopRate = 2
 
-            .AttackRate = 1.0001 / 2
+            .AttackRate = 1
 
         End With
 
@@ -204,7 +201,7 @@ Module modMain
 
         ' Sets DxLib's transparent colour to 153 in each channel (&H99), before any image is
         ' loaded.
-        SetTransColor(Val("&H99"), Val("&H99"), Val("&H99"))
+        SetTransColor(&H99, &H99, &H99)
 
         oMyHeli = New MyHeli
 
@@ -635,8 +632,6 @@ Module modMain
 
                         vFadeSpd = 5
 
-                        oMyBomb = Nothing
-
                     End If
 
                 End If
@@ -954,13 +949,9 @@ Module modMain
 
                     If oEnemy(vCnt).Out = 1 Then
 
-                        vFlg = oEnemy(vCnt).Pos
-
                         oEnemy(vCnt) = Nothing
 
                     Else
-
-                        vFlg = oEnemy(vCnt).Pos
 
                         oEnemy(vCnt).DrawEx()
 
@@ -1375,8 +1366,7 @@ Module modMain
             vLeft2,
             vTop2,
             vWidth2,
-            vHeight2,
-            vCnt As Integer
+            vHeight2 As Integer
 
         With oShot(pId)
 
@@ -1495,8 +1485,7 @@ Module modMain
             vLeft2,
             vTop2,
             vWidth2,
-            vHeight2,
-            vCnt As Integer
+            vHeight2 As Integer
 
         With oMyHeli
 
