@@ -205,7 +205,7 @@ Module modMain
 
         oMyHeli = New MyHeli
 
-        oMyHeli.SetSize(32, 32)
+        oMyHeli.SetSize(MYHELI_W, MYHELI_H)
 
         vHndMyHeli = ELoad("Archive\myheli.bmp")
 
@@ -306,9 +306,9 @@ Module modMain
 
         vLoop = 1
 
-        vExtend = 5000
+        vExtend = EXTEND_PTS
 
-        vSaveSY = 2208
+        vSaveSY = MAP_H - SCREEN_H
 
         vBonusRate = 1
 
@@ -405,7 +405,7 @@ Module modMain
 
             EClear()
 
-            EDraw(160, 0, vHndTitle, 0)
+            EDraw(SCREEN_X, SCREEN_Y, vHndTitle, 0)
 
             DispInfo()
 
@@ -471,13 +471,13 @@ Module modMain
             vEXY As Integer
 
         vReFire = 0
-        vShFlg = 3
+        vShFlg = SCROLL_SPD
 
         ' Frames between random spawns: 100 in loop 1 (PopRate 1), 50 in loops 2 and 3 (PopRate
         ' 2).
-        vFrmCnt = 100 / aLoopDiffData(vLoop).PopRate
+        vFrmCnt = AIR_ENTRY / aLoopDiffData(vLoop).PopRate
 
-        vSfirst = 20
+        vSfirst = DROP_RAPID
 
         vFadeStat = 0
 
@@ -527,25 +527,25 @@ Module modMain
                 ' held the later one wins.
                 If EInKey(&HC8) = 1 Then
 
-                    vKeyY = -4
+                    vKeyY = -MYHELI_SPD
 
                 End If
 
                 If EInKey(&HD0) = 1 Then
 
-                    vKeyY = 4
+                    vKeyY = MYHELI_SPD
 
                 End If
 
                 If EInKey(&HCB) = 1 Then
 
-                    vKeyX = -4
+                    vKeyX = -MYHELI_SPD
 
                 End If
 
                 If EInKey(&HCD) = 1 Then
 
-                    vKeyX = 4
+                    vKeyX = MYHELI_SPD
 
                 End If
 
@@ -555,7 +555,7 @@ Module modMain
                     ' the end of the loop.
                     If vReFire = 0 Then
 
-                        vReFire = 15
+                        vReFire = SHOT_RAPID
 
                         oMyHeli.Fire()
 
@@ -567,25 +567,25 @@ Module modMain
 
                 If EStick2(1, &HC8) = 1 Then
 
-                    vKeyY = -4
+                    vKeyY = -MYHELI_SPD
 
                 End If
 
                 If EStick2(1, &HD0) = 1 Then
 
-                    vKeyY = 4
+                    vKeyY = MYHELI_SPD
 
                 End If
 
                 If EStick2(1, &HCB) = 1 Then
 
-                    vKeyX = -4
+                    vKeyX = -MYHELI_SPD
 
                 End If
 
                 If EStick2(1, &HCD) = 1 Then
 
-                    vKeyX = 4
+                    vKeyX = MYHELI_SPD
 
                 End If
 
@@ -593,7 +593,7 @@ Module modMain
 
                     If vReFire = 0 Then
 
-                        vReFire = 15
+                        vReFire = SHOT_RAPID
 
                         oMyHeli.Fire()
 
@@ -630,7 +630,7 @@ Module modMain
 
                         vFadeStat = 1
 
-                        vFadeSpd = 5
+                        vFadeSpd = FADE_SPEED_B
 
                     End If
 
@@ -640,7 +640,7 @@ Module modMain
 
             ' Shots keep moving during fades and after a death. The hit tests below run only with
             ' no fade and the player alive.
-            For vCnt = 0 To 49
+            For vCnt = 0 To SHOTS_MAX - 1
 
                 If oShot(vCnt) IsNot Nothing Then
 
@@ -662,7 +662,7 @@ Module modMain
 
             If vFadeStat = 0 And vExitStat = 0 Then
 
-                For vCnt = 0 To 49
+                For vCnt = 0 To SHOTS_MAX - 1
 
                     If oShot(vCnt) IsNot Nothing Then
 
@@ -688,7 +688,7 @@ Module modMain
 
                                 vMyHelis += 1
 
-                                vExtend += 5000
+                                vExtend += EXTEND_PTS
 
                             End If
 
@@ -722,7 +722,7 @@ Module modMain
 
                             ' If all 50 explosion slots are busy, the enemy disappears without an
                             ' explosion.
-                            For vCnt2 = 0 To 49
+                            For vCnt2 = 0 To BOMBS_MAX - 1
 
                                 If oBomb(vCnt2) Is Nothing Then
 
@@ -748,7 +748,7 @@ Module modMain
 
             If vFadeStat = 0 And vExitStat = 0 Then
 
-                For vCnt = 0 To 49
+                For vCnt = 0 To SHOTS_MAX - 1
 
                     If oShot(vCnt) IsNot Nothing And oBoss IsNot Nothing Then
 
@@ -762,7 +762,7 @@ Module modMain
 
                             If oBoss.Break = 1 Then
 
-                                For vCnt2 = 0 To 49
+                                For vCnt2 = 0 To BOMBS_MAX - 1
 
                                     If oBigBomb(vCnt2) Is Nothing Then
 
@@ -791,7 +791,7 @@ Module modMain
 
                                             vMyHelis += 1
 
-                                            vExtend += 5000
+                                            vExtend += EXTEND_PTS
 
                                         End If
 
@@ -829,7 +829,7 @@ Module modMain
 
                         vDrop = 4
 
-                        vSfirst = 20
+                        vSfirst = DROP_RAPID
 
                     Else
 
@@ -857,7 +857,7 @@ Module modMain
 
                                 oEnemy(vCnt) = New Enemy
 
-                                oEnemy(vCnt).SetSize(32, 32)
+                                oEnemy(vCnt).SetSize(ENEMY_W, ENEMY_H)
 
                                 ' Keeps a 32-pixel enemy inside the view. With width 320 the
                                 ' offset is 0 to 287.
@@ -867,7 +867,7 @@ Module modMain
                                 ' the top.
                                 If vDrop = 3 Then
 
-                                    vTop = oBack.Y + oBack.Height - 32
+                                    vTop = oBack.Y + oBack.Height - ENEMY_H
 
                                 Else
 
@@ -889,7 +889,7 @@ Module modMain
 
                     vSfirst -= 1
 
-                    vFrmCnt = 100 / aLoopDiffData(vLoop).PopRate
+                    vFrmCnt = AIR_ENTRY / aLoopDiffData(vLoop).PopRate
 
                 End If
 
@@ -918,7 +918,7 @@ Module modMain
                                 ' X and Y from the stage file are offsets from the view's corner.
                                 oEnemy(vCnt2).SetParameters(oBack.X + aTankLocate(vCnt).X, _
                                                             oBack.Y + aTankLocate(vCnt).Y, _
-                                                            32, 32)
+                                                            ENEMY_W, ENEMY_H)
 
                                 oEnemy(vCnt2).SetType(oBack, 1, _
                                                       aTankLocate(vCnt).Type, 0, _
@@ -1014,7 +1014,7 @@ Module modMain
             ' Enemy bullets are frozen and hidden during a fade.
             If vFadeStat = 0 Then
 
-                For vCnt = 0 To 499
+                For vCnt = 0 To BALLETS_MAX - 1
 
                     If oBallet(vCnt) IsNot Nothing Then
 
@@ -1052,7 +1052,7 @@ Module modMain
 
             End If
 
-            For vCnt = 0 To 49
+            For vCnt = 0 To ITEMS_MAX - 1
 
                 If oItem(vCnt) IsNot Nothing Then
 
@@ -1090,7 +1090,7 @@ Module modMain
 
             End If
 
-            For vCnt = 0 To 49
+            For vCnt = 0 To BOMBS_MAX - 1
 
                 If oBomb(vCnt) IsNot Nothing Then
 
@@ -1106,7 +1106,7 @@ Module modMain
 
             Next
 
-            For vCnt = 0 To 49
+            For vCnt = 0 To BOMBS_MAX - 1
 
                 If oBigBomb(vCnt) IsNot Nothing Then
 
@@ -1122,7 +1122,7 @@ Module modMain
 
                             vFadeStat = 1
 
-                            vFadeSpd = 1
+                            vFadeSpd = FADE_SPEED_A
 
                             vFadeCnt = 255
 
@@ -1155,7 +1155,7 @@ Module modMain
 
                     oBack.Scroll(0, -1)
 
-                    vShFlg = 3
+                    vShFlg = SCROLL_SPD
 
                     For vCnt = 0 To 49
 
@@ -1184,7 +1184,7 @@ Module modMain
 
                         vFadeCnt = 255
 
-                        vFadeSpd = 1
+                        vFadeSpd = FADE_SPEED_A
 
                         vExitStat = 2
 
@@ -1266,7 +1266,7 @@ Module modMain
 
             stage = stage + 1
 
-            vSaveSY = 2208
+            vSaveSY = MAP_H - SCREEN_H
 
             If stage > 4 Then
 
@@ -1554,7 +1554,7 @@ Module modMain
 
         End With
 
-        For vCnt = 0 To 499
+        For vCnt = 0 To BALLETS_MAX - 1
 
             If oBallet(vCnt) IsNot Nothing Then
 
@@ -1656,7 +1656,7 @@ Module modMain
 
         oBoss = Nothing
 
-        For vCnt = 0 To 49
+        For vCnt = 0 To SHOTS_MAX - 1
 
             oShot(vCnt) = Nothing
 
@@ -1668,19 +1668,19 @@ Module modMain
 
         Next
 
-        For vCnt = 0 To 499
+        For vCnt = 0 To BALLETS_MAX - 1
 
             oBallet(vCnt) = Nothing
 
         Next
 
-        For vCnt = 0 To 49
+        For vCnt = 0 To BOMBS_MAX - 1
 
             oBomb(vCnt) = Nothing
 
         Next
 
-        For vCnt = 0 To 49
+        For vCnt = 0 To ITEMS_MAX - 1
 
             oItem(vCnt) = Nothing
 
@@ -1698,18 +1698,18 @@ Module modMain
 
         vHndMap = ELoad("Archive\" & aStageMap(stage))
 
-        oBack = New GameScreen(vHndMap, 160, 0, 320, 480, 0, 2208)
+        oBack = New GameScreen(vHndMap, SCREEN_X, SCREEN_Y, SCREEN_W, SCREEN_H, 0, MAP_H - SCREEN_H)
 
         ' The map is 2688 pixels high and the view 480, so a fresh start shows ScrollY 2208 (2688
         ' - 480). A death at ScrollY 1344 or less resumes from the midpoint 1344; an earlier death
         ' restarts from the bottom.
-        If vSaveSY <= (2688 / 2) Then
+        If vSaveSY <= (MAP_H / 2) Then
 
-            oBack.ScrollY = (2688 / 2)
+            oBack.ScrollY = (MAP_H / 2)
 
         Else
 
-            oBack.ScrollY = 2688 - oBack.Height
+            oBack.ScrollY = MAP_H - oBack.Height
 
         End If
 
