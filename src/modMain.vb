@@ -411,7 +411,7 @@ Module modMain
 
             If vDevice = 0 Then
 
-                If EInKey(&H39) = 1 Then
+                If EInKey(KEY_INPUT_SPACE) = 1 Then
 
                     Exit Do
 
@@ -419,7 +419,7 @@ Module modMain
 
             Else
 
-                If EStick2(1, &H39) = 1 Then
+                If EStick2(1, KEY_INPUT_SPACE) = 1 Then
 
                     Exit Do
 
@@ -427,7 +427,7 @@ Module modMain
 
             End If
 
-            If EInKey(&H1) = 1 Then
+            If EInKey(KEY_INPUT_ESCAPE) = 1 Then
 
                 vExitStat = -1
 
@@ -525,31 +525,31 @@ Module modMain
 
                 ' Down is tested after up and right after left, so when both keys of a pair are
                 ' held the later one wins.
-                If EInKey(&HC8) = 1 Then
+                If EInKey(KEY_INPUT_UP) = 1 Then
 
                     vKeyY = -MYHELI_SPD
 
                 End If
 
-                If EInKey(&HD0) = 1 Then
+                If EInKey(KEY_INPUT_DOWN) = 1 Then
 
                     vKeyY = MYHELI_SPD
 
                 End If
 
-                If EInKey(&HCB) = 1 Then
+                If EInKey(KEY_INPUT_LEFT) = 1 Then
 
                     vKeyX = -MYHELI_SPD
 
                 End If
 
-                If EInKey(&HCD) = 1 Then
+                If EInKey(KEY_INPUT_RIGHT) = 1 Then
 
                     vKeyX = MYHELI_SPD
 
                 End If
 
-                If EInKey(&H2C) = 1 Then
+                If EInKey(KEY_INPUT_Z) = 1 Then
 
                     ' vReFire holds 15 frames between shots. It counts down once per frame near
                     ' the end of the loop.
@@ -565,31 +565,31 @@ Module modMain
 
             ElseIf vDevice = 1 Then
 
-                If EStick2(1, &HC8) = 1 Then
+                If EStick2(1, KEY_INPUT_UP) = 1 Then
 
                     vKeyY = -MYHELI_SPD
 
                 End If
 
-                If EStick2(1, &HD0) = 1 Then
+                If EStick2(1, KEY_INPUT_DOWN) = 1 Then
 
                     vKeyY = MYHELI_SPD
 
                 End If
 
-                If EStick2(1, &HCB) = 1 Then
+                If EStick2(1, KEY_INPUT_LEFT) = 1 Then
 
                     vKeyX = -MYHELI_SPD
 
                 End If
 
-                If EStick2(1, &HCD) = 1 Then
+                If EStick2(1, KEY_INPUT_RIGHT) = 1 Then
 
                     vKeyX = MYHELI_SPD
 
                 End If
 
-                If EStick2(1, &H2C) = 1 Then
+                If EStick2(1, KEY_INPUT_Z) = 1 Then
 
                     If vReFire = 0 Then
 
@@ -1225,7 +1225,7 @@ Module modMain
             EFlip()
 
             ' Quits the whole program, not just the stage.
-            If EInKey(1) = 1 Then
+            If EInKey(KEY_INPUT_ESCAPE) = 1 Then
 
                 vExitStat = -1
 

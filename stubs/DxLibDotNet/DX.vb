@@ -10,6 +10,7 @@ Namespace DxLibDLL
 
         Public Const DX_SCREEN_BACK As Integer = -2
 
+        Public Const KEY_INPUT_ESCAPE As Integer = &H1
         Public Const KEY_INPUT_Z As Integer = &H2C
         Public Const KEY_INPUT_X As Integer = &H2D
         Public Const KEY_INPUT_C As Integer = &H2E
@@ -29,7 +30,7 @@ Namespace DxLibDLL
         Public Const PAD_INPUT_10 As Integer = &H80
 
         Private Shared ReadOnly fKeys As New Dictionary(Of Integer, Keys) From {
-            {&H1, Keys.Escape}, {KEY_INPUT_Z, Keys.Z}, {KEY_INPUT_X, Keys.X}, {KEY_INPUT_C, Keys.C},
+            {KEY_INPUT_ESCAPE, Keys.Escape}, {KEY_INPUT_Z, Keys.Z}, {KEY_INPUT_X, Keys.X}, {KEY_INPUT_C, Keys.C},
             {KEY_INPUT_SPACE, Keys.Space}, {KEY_INPUT_UP, Keys.Up}, {KEY_INPUT_LEFT, Keys.Left},
             {KEY_INPUT_RIGHT, Keys.Right}, {KEY_INPUT_DOWN, Keys.Down}}
         Private Shared ReadOnly fPadKeys As New Dictionary(Of Integer, Integer) From {
