@@ -462,11 +462,11 @@ Module modMain
             vCnt2,
             vLeft,
             vTop,
-            vDrop,
+            vType,
             vFlg,
             vShFlg,
-            vSfirst,
-            vSafter,
+            vDropCnt,
+            vGroupSize,
             vEXX,
             vEXY As Integer
 
@@ -477,7 +477,7 @@ Module modMain
         ' 2).
         vFrmCnt = AIR_ENTRY / aLoopDiffData(vLoop).PopRate
 
-        vSfirst = DROP_RAPID
+        vDropCnt = DROP_RAPID
 
         vFadeStat = 0
 
@@ -822,34 +822,34 @@ Module modMain
 
                 If vFrmCnt <= 0 Then
 
-                    ' Every 20th spawn is type 4. vSfirst starts at 20, so the first comes after
+                    ' Every 20th spawn is type 4. vDropCnt starts at 20, so the first comes after
                     ' 20 table spawns, and later ones after 19 because the reset value is
                     ' decremented at once. Other spawns take a type from the current stage's row.
-                    If vSfirst <= 0 Then
+                    If vDropCnt <= 0 Then
 
-                        vDrop = 4
+                        vType = 4
 
-                        vSfirst = DROP_RAPID
+                        vDropCnt = DROP_RAPID
 
                     Else
 
-                        vDrop = aEnemyTable(stage, GetRand(9))
+                        vType = aEnemyTable(stage, GetRand(9))
 
                     End If
 
                     ' Types 1 and 2 come in groups of three, other types singly. A group member
                     ' with no free slot is dropped.
-                    If vDrop = 1 Or vDrop = 2 Then
+                    If vType = 1 Or vType = 2 Then
 
-                        vSafter = 3
+                        vGroupSize = 3
 
                     Else
 
-                        vSafter = 1
+                        vGroupSize = 1
 
                     End If
 
-                    For vCnt2 = 1 To vSafter
+                    For vCnt2 = 1 To vGroupSize
 
                         For vCnt = 0 To 49
 
@@ -865,7 +865,7 @@ Module modMain
 
                                 ' Type 3 enters at the bottom edge of the view, all other types at
                                 ' the top.
-                                If vDrop = 3 Then
+                                If vType = 3 Then
 
                                     vTop = oBack.Y + oBack.Height - ENEMY_H
 
@@ -877,7 +877,7 @@ Module modMain
 
                                 oEnemy(vCnt).SetLocate(vLeft, vTop)
 
-                                oEnemy(vCnt).SetType(oBack, 0, vDrop, GetRand(1), 0, 0)
+                                oEnemy(vCnt).SetType(oBack, 0, vType, GetRand(1), 0, 0)
 
                                 Exit For
 
@@ -887,7 +887,7 @@ Module modMain
 
                     Next
 
-                    vSfirst -= 1
+                    vDropCnt -= 1
 
                     vFrmCnt = AIR_ENTRY / aLoopDiffData(vLoop).PopRate
 
